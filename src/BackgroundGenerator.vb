@@ -1,0 +1,188 @@
+Public Class BackgroundGenerator
+
+    Private t As Threading.Thread
+    Private maxcachesize As Integer = 150
+
+
+    Public Sub New(ByVal filename As String, ByVal img As Drawing.Bitmap)
+        OutFilename = filename
+        Desk = img
+    End Sub
+
+    Public Sub StartRunning()
+        IsRunning = True
+        t = New Threading.Thread(AddressOf StartThread)
+        t.Start()
+    End Sub
+
+    Public Sub StopRunning()
+        t.Abort()
+    End Sub
+
+    Private Sub StartThread()
+
+        Dim desktopBounds As Drawing.Rectangle = System.Windows.Forms.Screen.PrimaryScreen.Bounds
+        Dim ScreenSize As Drawing.Size = desktopBounds.Size
+
+        Dim g As Drawing.Graphics = Graphics.FromImage(Desk)
+        g.SmoothingMode = Drawing2D.SmoothingMode.AntiAlias
+        g.InterpolationMode = Drawing2D.InterpolationMode.HighQualityBicubic
+        Dim h As Integer = Settings.ArtworkSize
+
+        ' get files
+        Dim files() As String = GetFiles(Settings.PhotoPath, Settings.IncludeSubfolders, "*.jpg")
+        Dim listoffiles As New ArrayList
+        listoffiles.AddRange(files)
+
+        Dim count As Integer = Settings.PictureCount
+
+        If imgHT Is Nothing Then
+            imgHT = New Hashtable(count)
+        End If
+
+        Dim i As Integer
+        For i = 0 To Settings.PictureCount - 1
+            If Not MainForm Is Nothing Then
+                With MainForm
+                    ' For example, i = 5 with count = 20 shows 25. The bar never reaches 100
+                    ' inside the loop and is reset to 0 afterwards.
+                    .pb.Value = CInt(CDbl(i) / CDbl(count) * 100)
+                    .pb.Refresh()
+                    .lblStatus.Text = "Generating background...picture " & i + 1 & " of " & Settings.PictureCount
+                    .lblStatus.Refresh()
+                    .pb2.Value = CInt(CDbl(i) / CDbl(Settings.PictureCount) * 100)
+                    .pb2.Refresh()
+                End With
+            End If
+
+            ' Each photo is used at most once, so the loop ends early when the folder has fewer
+            ' photos than the picture count.
+            If listoffiles.Count = 0 Then Exit For
+            Dim index As Integer = RAND.Next(0, listoffiles.Count)
+            Try
+
+                Dim img As Drawing.Bitmap
+                ' When the target size exceeds 195 pixels (150 × 1.3), the photo is scaled
+                ' straight to that size and not cached. Smaller targets reuse a 150-pixel cached
+                ' copy, which is then stretched to size.
+                If h > maxcachesize * 1.3 Then
+                    img = GetScaledImage(listoffiles.Item(index), h)
+                Else
+                    If imgHT.Contains(listoffiles.Item(index)) = True Then
+                        img = imgHT.Item(listoffiles.Item(index))
+
+                    Else
+                        img = GetScaledImage(listoffiles.Item(index), maxcachesize)
+                        ' The table keeps its own clone, so the cache holds a separate copy from
+                        ' the bitmap drawn here.
+                        imgHT.Add(listoffiles.Item(index), img.Clone)
+                    End If
+
+                End If
+                ' The longer side becomes h. For example, 300×200 gives ar 1.5, so with h = 200
+                ' the picture is drawn at 200×133.
+                Dim ar As Single = img.Width / img.Height
+                Dim n_width As Integer
+                Dim n_height As Integer
+                If ar > 1 Then
+                    n_width = CInt(h)
+                    n_height = CInt(h / ar)
+                ElseIf ar = 1 Then
+                    n_width = CInt(h)
+                    n_height = CInt(h)
+                Else
+                    n_width = CInt(h * ar)
+                    n_height = CInt(h)
+                End If
+
+                Dim state As Drawing2D.GraphicsState = g.Save()
+                Dim mtx As New Drawing2D.Matrix()
+                ' With Append order the rotation is applied first and the translation second. The
+                ' picture is turned by Z degrees about the origin and then moved to its location.
+                mtx.Rotate(PictureLocations.Item(i).Z, Drawing2D.MatrixOrder.Append)
+                mtx.Translate(PictureLocations.Item(i).X + n_width / 2, PictureLocations.Item(i).Y + n_height / 2, Drawing2D.MatrixOrder.Append)
+                g.Transform = mtx
+                Try
+                    DrawImageTransparent(g, img, New Drawing.Rectangle(0 - n_width, 0 - n_height, n_width, n_height), Settings.PictureOpacity)
+                Catch ex As Exception
+
+                End Try
+
+
+                g.Restore(state)
+
+                ' A file is removed only after it is placed without an exception. A file that
+                ' fails stays in the list and can be picked again.
+                listoffiles.RemoveAt(index)
+
+
+            Catch ex As Exception
+                'something went wrong
+            End Try
+            If Not MainForm Is Nothing Then
+                MainForm.BackgroundImage = Desk
+                MainForm.Refresh()
+            End If
+        Next
+
+        If Not MainForm Is Nothing Then
+            With MainForm
+                .pb.Value = 0
+                .pb.Refresh()
+                .pb2.Value = 0
+                .pb2.Refresh()
+                .BackgroundImage = Desk
+                .Refresh()
+                .lblStatus.Text = ""
+                .lblStatus.Refresh()
+                .btnGenerate.Text = "Generate"
+                .btnGenerate.Refresh()
+                .btnGenerate2.Text = "Generate"
+                .btnGenerate2.Refresh()
+            End With
+        End If
+        ' save the file
+        If Not IO.Directory.Exists(UserFolder) Then
+            IO.Directory.CreateDirectory(UserFolder)
+        End If
+
+        Desk.Save(OutFilename, Drawing.Imaging.ImageFormat.Bmp)
+        ' The JPEG name is made by replacing ".bmp", which is case-sensitive. If OutFilename lacks
+        ' ".bmp", this save overwrites the bitmap file.
+        Desk.Save(Replace(OutFilename, ".bmp", ".jpg"), Drawing.Imaging.ImageFormat.Jpeg)
+        'Set the wallpaper to the output
+        Desktop.SetWallpaper(OutFilename)
+
+
+        IsRunning = False
+    End Sub
+
+    Public Property IsRunning() As Boolean
+        Get
+            Return _IsRunning
+        End Get
+        Set(ByVal Value As Boolean)
+            _IsRunning = Value
+        End Set
+    End Property
+    Public Property OutFilename() As String
+        Get
+            Return _OutFilename
+        End Get
+        Set(ByVal Value As String)
+            _OutFilename = Value
+        End Set
+    End Property
+    Public Property Desk() As Drawing.Bitmap
+        Get
+            Return _Desk
+        End Get
+        Set(ByVal Value As Drawing.Bitmap)
+            _Desk = Value
+        End Set
+    End Property
+
+    Private _IsRunning As Boolean
+    Private _OutFilename As String
+    Private _Desk As Drawing.Bitmap
+End Class
