@@ -99,8 +99,8 @@ Public Class BackgroundGenerator
                 Dim mtx As New Drawing2D.Matrix()
                 ' With Append order the rotation is applied first and the translation second. The
                 ' picture is turned by Z degrees about the origin and then moved to its location.
-                mtx.Rotate(PictureLocations.Item(i).Z, Drawing2D.MatrixOrder.Append)
-                mtx.Translate(PictureLocations.Item(i).X + n_width / 2, PictureLocations.Item(i).Y + n_height / 2, Drawing2D.MatrixOrder.Append)
+                mtx.Rotate(PictureLocations(i).Z, Drawing2D.MatrixOrder.Append)
+                mtx.Translate(PictureLocations(i).X + n_width / 2, PictureLocations(i).Y + n_height / 2, Drawing2D.MatrixOrder.Append)
                 g.Transform = mtx
                 Try
                     DrawImageTransparent(g, img, New Drawing.Rectangle(0 - n_width, 0 - n_height, n_width, n_height), Settings.PictureOpacity)

@@ -28,7 +28,7 @@ Public Class Form1
     Sub LoadBackgrounds()
         Try
             Dim files() As String = System.IO.Directory.GetFiles( _
-                Module1.appLocation & "res\tiles\", "*.jpg")
+                Module1.appLocation & "res" & System.IO.Path.DirectorySeparatorChar & "tiles" & System.IO.Path.DirectorySeparatorChar, "*.jpg")
             imglist = New ImageList
             imgNames = New ArrayList
             ' Tiles are scaled to 48 by 48 icons for the picker.
@@ -60,6 +60,7 @@ Public Class Form1
     Private Sub Form1_Closing(ByVal sender As Object, ByVal e As System.ComponentModel.CancelEventArgs) Handles MyBase.Closing
         FormIsClosing = True
         Settings.RunAutomaticUpdates()
+        If Not IO.Directory.Exists(UserFolder) Then IO.Directory.CreateDirectory(UserFolder)
         Settings.SerializeSettings(Module1.settingsFile)
     End Sub
 
@@ -306,8 +307,8 @@ Public Class Form1
     ''' </summary>
     Public Sub UpdateUI()
         With Settings
-            ' The trailing backslash makes the displayed folder relative to the Personal folder.
-            Dim removeme As String = System.Environment.GetFolderPath(Environment.SpecialFolder.Personal) & "\"
+            ' The trailing separator makes the displayed folder relative to the Personal folder.
+            Dim removeme As String = System.Environment.GetFolderPath(Environment.SpecialFolder.Personal) & System.IO.Path.DirectorySeparatorChar
             Me.txtFolder.Text = Replace(.PhotoPath, removeme, "")
             Me.chkIncludeSubfolders.Checked = Settings.IncludeSubfolders
             If Directory.Exists(Settings.PhotoPath) Then
@@ -388,7 +389,7 @@ Public Class Form1
 
     Private Sub btnFolder_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnFolder.Click
         If Me.fld.ShowDialog = DialogResult.OK Then
-            Settings.PhotoPath = Me.fld.SelectedPath & "\"
+            Settings.PhotoPath = Me.fld.SelectedPath & System.IO.Path.DirectorySeparatorChar
             Dim removeme As String = System.IO.Path.GetDirectoryName(CStr(Environment.SpecialFolder.Personal))
             Me.txtFolder.Text = Replace(Settings.PhotoPath, removeme, "")
             Try

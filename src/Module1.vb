@@ -30,7 +30,7 @@ Module Module1
 
     Friend FormIsClosing As Boolean = False
 
-    Friend UserFolder As String = Environment.GetFolderPath(Environment.SpecialFolder.ApplicationData) & "\Dordebex\Photo Stacker\"
+    Friend UserFolder As String = Environment.GetFolderPath(Environment.SpecialFolder.ApplicationData) & System.IO.Path.DirectorySeparatorChar & "Dordebex" & System.IO.Path.DirectorySeparatorChar & "Photo Stacker" & System.IO.Path.DirectorySeparatorChar
 
     Friend OutPutFile As String = UserFolder & "desktop.bmp"
 
@@ -168,7 +168,8 @@ Module Module1
                     dn.FillRectangle(br, New Rectangle(0, 0, desk.Width, desk.Height))
                     br.Dispose()
                     Dim bgpic As Image 'get background pic first...
-                    bgpic = Image.FromFile(Settings.BackgroundPhoto)
+                    ' A copy with an alpha channel, since libgdiplus fades only such a source.
+                    bgpic = New Bitmap(Image.FromFile(Settings.BackgroundPhoto))
                     Dim fillRec As Rectangle = GetFillRectangle(bgpic.Size, sz)
                     DrawImageTransparent(dn, bgpic, fillRec, CSng(Settings.BackgroundOpacity))
             End Select

@@ -53,7 +53,7 @@ Public Class SettingsInfo
             Dim res As New SettingsInfo
             With res
                 .Layout = LayoutStyle.Scattered
-                Dim mypics() As String = IO.Directory.GetFiles(appLocation & "res\tiles\", "*.jpg")
+                Dim mypics() As String = IO.Directory.GetFiles(appLocation & "res" & System.IO.Path.DirectorySeparatorChar & "tiles" & System.IO.Path.DirectorySeparatorChar, "*.jpg")
                 If .Layout = LayoutStyle.Scattered Then
                     ' Draws above the last tile index pick a solid colour. With 10 tiles, 0-9 pick
                     ' a tile and 10-13 pick a colour. With no tiles the upper bound is negative,
@@ -126,7 +126,7 @@ Public Class SettingsInfo
             .Background = BackgroundType.Color
             .Layout = LayoutStyle.Scattered
             .IncludeSubfolders = False
-            .PhotoPath = System.Environment.GetFolderPath(Environment.SpecialFolder.MyPictures) & "\"
+            .PhotoPath = System.Environment.GetFolderPath(Environment.SpecialFolder.MyPictures) & System.IO.Path.DirectorySeparatorChar
             .BackgroundOpacity = 0.3
             .FirstTimeStartup = True
             .PictureOpacity = 1

@@ -1,0 +1,48 @@
+''' <summary>
+''' Fills imgHT with the 150-pixel copies of the photos in the picture folder on its own thread, so
+''' that BackgroundGenerator finds them cached.
+''' </summary>
+Public Class ImageCacher
+
+    Private t As Threading.Thread
+    Private maxcachesize As Integer = 150
+
+    Public Sub StartRunning()
+        IsRunning = True
+        t = New Threading.Thread(AddressOf StartThread)
+        t.Start()
+    End Sub
+
+    Public Sub StopRunning()
+        t.Abort()
+    End Sub
+
+    Private Sub StartThread()
+        Try
+            Dim files() As String = GetFiles(Settings.PhotoPath, Settings.IncludeSubfolders, "*.jpg")
+            If imgHT Is Nothing Then
+                imgHT = New Hashtable(files.Length)
+            End If
+            For Each file As String In files
+                If FormIsClosing Then Exit For
+                If Not imgHT.Contains(file) Then
+                    imgHT.Add(file, GetScaledImage(file, maxcachesize))
+                End If
+            Next
+        Catch ex As Exception
+            'no picture folder, or a file that can't be read.
+        End Try
+        IsRunning = False
+    End Sub
+
+    Public Property IsRunning() As Boolean
+        Get
+            Return _IsRunning
+        End Get
+        Set(ByVal Value As Boolean)
+            _IsRunning = Value
+        End Set
+    End Property
+
+    Private _IsRunning As Boolean
+End Class
