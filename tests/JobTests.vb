@@ -136,16 +136,29 @@ Public Class JobTests
 
     <Fact>
     Public Sub CancelStopsARunningGenerate()
+        For i As Integer = 1 To 36
+            SavePhoto(Path.Combine(Pictures, i & ".jpg"), Color.Gray, New Size(400, 300))
+        Next
+        Settings.PictureCount = 40
         Dim form As Form1 = SaveAndOpenWindow()
+        WaitUntil(Function() Not cache.IsRunning)
+        ' The generator then leaves the window alone, so that it is stopped in its own work, and
+        ' caches each picture that it places.
+        MainForm = Nothing
+        imgHT = Nothing
 
         form.btnGenerate.PerformClick()
+        WaitUntil(Function() imgHT IsNot Nothing AndAlso imgHT.Count > 0)
         form.btnGenerate.PerformClick()
 
         Assert.Null(backgen)
         Assert.Equal("Generate", form.btnGenerate.Text)
         Assert.Equal("Generate", form.btnGenerate2.Text)
-        Threading.Thread.Sleep(1000)
+        Dim placed As Integer = imgHT.Count
+        Threading.Thread.Sleep(500)
+        Assert.InRange(imgHT.Count, placed, placed + 1)
         Assert.False(File.Exists(OutPutFile))
+        MainForm = form
     End Sub
 
     <Fact>
