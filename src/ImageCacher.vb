@@ -30,7 +30,7 @@ Public Class ImageCacher
                 End If
             Next
         Catch ex As Exception
-            'no picture folder, or a file that can't be read.
+            'the picture folder is missing or can't be read.
         End Try
         IsRunning = False
     End Sub
