@@ -55,6 +55,7 @@ Public Class JobTests
         If backgen IsNot Nothing AndAlso backgen.IsRunning Then backgen.StopRunning()
         cache = Nothing
         backgen = Nothing
+        Directory.Delete(home, True)
     End Sub
 
     <Fact>
