@@ -20,6 +20,11 @@ Public Class BackgroundGenerator
     End Sub
 
     Private Sub StartThread()
+        ' No background could be made, its tile or photo being gone: there is nothing to draw on.
+        If Desk Is Nothing Then
+            IsRunning = False
+            Exit Sub
+        End If
 
         Dim desktopBounds As Drawing.Rectangle = System.Windows.Forms.Screen.PrimaryScreen.Bounds
         Dim ScreenSize As Drawing.Size = desktopBounds.Size
@@ -29,8 +34,9 @@ Public Class BackgroundGenerator
         g.InterpolationMode = Drawing2D.InterpolationMode.HighQualityBicubic
         Dim h As Integer = Settings.ArtworkSize
 
-        ' get files
-        Dim files() As String = GetFiles(Settings.PhotoPath, Settings.IncludeSubfolders, "*.jpg")
+        ' get files; a picture folder that is gone gives none, so the background stands alone.
+        Dim files() As String = {}
+        If IO.Directory.Exists(Settings.PhotoPath) Then files = GetFiles(Settings.PhotoPath, Settings.IncludeSubfolders, "*.jpg")
         Dim listoffiles As New ArrayList
         listoffiles.AddRange(files)
 
@@ -43,6 +49,8 @@ Public Class BackgroundGenerator
         Dim i As Integer
         For i = 0 To Settings.PictureCount - 1
             If Not MainForm Is Nothing Then
+                ' The window is changed on its own thread, which this one waits for.
+                MainForm.Invoke(New MethodInvoker(Sub()
                 With MainForm
                     ' For example, i = 5 with count = 20 shows 25. The bar never reaches 100
                     ' inside the loop and is reset to 0 afterwards.
@@ -53,6 +61,7 @@ Public Class BackgroundGenerator
                     .pb2.Value = CInt(CDbl(i) / CDbl(Settings.PictureCount) * 100)
                     .pb2.Refresh()
                 End With
+                End Sub))
             End If
 
             ' Each photo is used at most once, so the loop ends early when the folder has fewer
@@ -98,18 +107,21 @@ Public Class BackgroundGenerator
                 Dim state As Drawing2D.GraphicsState = g.Save()
                 Dim mtx As New Drawing2D.Matrix()
                 ' With Append order the rotation is applied first and the translation second. The
-                ' picture is turned by Z degrees about the origin and then moved to its location.
+                ' picture, centred on the origin, is turned by Z degrees about its centre and then
+                ' moved to its location.
                 mtx.Rotate(PictureLocations(i).Z, Drawing2D.MatrixOrder.Append)
                 mtx.Translate(PictureLocations(i).X + n_width / 2, PictureLocations(i).Y + n_height / 2, Drawing2D.MatrixOrder.Append)
                 g.Transform = mtx
                 Try
-                    DrawImageTransparent(g, img, New Drawing.Rectangle(0 - n_width, 0 - n_height, n_width, n_height), Settings.PictureOpacity)
+                    DrawImageTransparent(g, img, New Drawing.Rectangle(0 - n_width \ 2, 0 - n_height \ 2, n_width, n_height), Settings.PictureOpacity)
                 Catch ex As Exception
 
                 End Try
 
 
                 g.Restore(state)
+                ' A picture scaled here for this run alone is not kept.
+                If h > maxcachesize * 1.3 Then img.Dispose()
 
                 ' A file is removed only after it is placed without an exception. A file that
                 ' fails stays in the list and can be picked again.
@@ -120,12 +132,15 @@ Public Class BackgroundGenerator
                 'something went wrong
             End Try
             If Not MainForm Is Nothing Then
+                MainForm.Invoke(New MethodInvoker(Sub()
                 MainForm.BackgroundImage = Desk
                 MainForm.Refresh()
+                End Sub))
             End If
         Next
 
         If Not MainForm Is Nothing Then
+            MainForm.Invoke(New MethodInvoker(Sub()
             With MainForm
                 .pb.Value = 0
                 .pb.Refresh()
@@ -140,7 +155,9 @@ Public Class BackgroundGenerator
                 .btnGenerate2.Text = "Generate"
                 .btnGenerate2.Refresh()
             End With
+            End Sub))
         End If
+        g.Dispose()
         ' save the file
         If Not IO.Directory.Exists(UserFolder) Then
             IO.Directory.CreateDirectory(UserFolder)

@@ -40,8 +40,12 @@ Public Class Form1
                     ' If a file fails to load, the exception skips both the list item and the
                     ' name. ListView item indices therefore stay aligned with imgNames, which
                     ' UpdateSettings relies on.
-                    imglist.Images.Add(Image.FromFile(files(i)))
-                    listBackground.Items.Add("", i)
+                    ' A copy, so that the tile file is not kept open.
+                    Using tile As Image = Image.FromFile(files(i))
+                        imglist.Images.Add(New Bitmap(tile))
+                    End Using
+                    ' The saved tile starts selected, so the first preview keeps it.
+                    listBackground.Items.Add("", imglist.Images.Count - 1).Selected = (files(i) = Settings.BackgroundTile)
                     imgNames.Add(files(i))
                 Catch ex As Exception
                     'this might not be an image. 

@@ -49,6 +49,7 @@ Public Class ImageTools
                 ' the default mode.
                 objGraphics.InterpolationMode = InterpolationMode.HighQualityBicubic
                 objGraphics.DrawImage(objImage, 0, 0, newSize.Width, newSize.Height)
+                objGraphics.Dispose()
                 objImage.Dispose()
                 Return objThumbnail
             End If
@@ -68,6 +69,7 @@ Public Class ImageTools
         Dim objGraphics As Graphics = Graphics.FromImage(objThumbnail)
         objGraphics.InterpolationMode = InterpolationMode.HighQualityBicubic
         objGraphics.DrawImage(mySource, 0, 0, newSize.Width, newSize.Height)
+        objGraphics.Dispose()
         Return objThumbnail
     End Function
 
@@ -209,8 +211,9 @@ Public Class ImageTools
         ElseIf t > 255 Then
             t = 255
         End If
-        grf.DrawLine(New Pen(Color.FromArgb(t, lineColor), lineWidth), _
-                    startPoint, endPoint)
+        Using linePen As New Pen(Color.FromArgb(t, lineColor), lineWidth)
+            grf.DrawLine(linePen, startPoint, endPoint)
+        End Using
     End Sub
 
     Public Enum AnimateStyle
@@ -264,7 +267,9 @@ Public Class ImageTools
         ElseIf t > 255 Then
             t = 255
         End If
-        grf.FillPolygon(New SolidBrush(Color.FromArgb(t, arrowColor)), arrowPoints)
+        Using arrowBrush As New SolidBrush(Color.FromArgb(t, arrowColor))
+            grf.FillPolygon(arrowBrush, arrowPoints)
+        End Using
     End Sub
 
     ''' <summary>
@@ -333,13 +338,16 @@ Public Class ImageTools
                 shadowBrush.SurroundColors = New Color() {shadowOuterColor}
                 shadowBrush.FocusScales = New PointF(shadowFade, shadowFade)
                 grf.FillRectangle(shadowBrush, ShadowRect)
+                shadowBrush.Dispose()
                 roundedRect.Dispose()
             ' HardSquare fills with shadowInnerColor only; shadowOuterColor and shadowFade have no
             ' effect.
             Case ShadowStyle.HardSquare
                 Dim ShadowRectHard = New System.Drawing.Rectangle(shadowLocation, shadowSize)
                 Dim roundedRectHard = New Drawing2D.GraphicsPath
-                grf.FillRectangle(New SolidBrush(shadowInnerColor), ShadowRectHard)
+                Using hardBrush As New SolidBrush(shadowInnerColor)
+                    grf.FillRectangle(hardBrush, ShadowRectHard)
+                End Using
                 roundedRectHard.Dispose()
             Case ShadowStyle.SoftRounded
                 Dim rect As New Rectangle(shadowLocation, shadowSize)
@@ -354,6 +362,7 @@ Public Class ImageTools
                 ' 0.72 by 0.9.
                 shadowBrush.FocusScales = New PointF(shadowFade * 0.8, shadowFade)
                 grf.FillRectangle(shadowBrush, rect)
+                shadowBrush.Dispose()
                 roundedRectPath.Dispose()
         End Select
     End Sub

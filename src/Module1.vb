@@ -162,6 +162,7 @@ Module Module1
                             dn.DrawImage(tile, wh, hh, tile.Width, tile.Height)
                         Next
                     Next
+                    tile.Dispose()
                 Case SettingsInfo.BackgroundType.Photo '2 for photo
                     ' White underneath, so the partly transparent photo fades toward white.
                     Dim br As New SolidBrush(Color.White)
@@ -169,10 +170,14 @@ Module Module1
                     br.Dispose()
                     Dim bgpic As Image 'get background pic first...
                     ' A copy with an alpha channel, since libgdiplus fades only such a source.
-                    bgpic = New Bitmap(Image.FromFile(Settings.BackgroundPhoto))
+                    Using photo As Image = Image.FromFile(Settings.BackgroundPhoto)
+                        bgpic = New Bitmap(photo)
+                    End Using
                     Dim fillRec As Rectangle = GetFillRectangle(bgpic.Size, sz)
                     DrawImageTransparent(dn, bgpic, fillRec, CSng(Settings.BackgroundOpacity))
+                    bgpic.Dispose()
             End Select
+            dn.Dispose()
             outi = desk
             Return outi
         Catch ex As Exception
@@ -226,8 +231,8 @@ Module Module1
             Case Is < 400
                 xtrasize = 3
         End Select
+        Dim currentBitmap As Bitmap = Nothing
         Try
-            Dim currentBitmap As Bitmap
             currentBitmap = Image.FromFile(filename)
             Dim ratio As Single = CSng(currentBitmap.Width / currentBitmap.Height)
             Dim picWidth As Integer
@@ -252,11 +257,13 @@ Module Module1
             ' by the padding.
             DrawDropShadow(dn, System.Drawing.Color.Black, System.Drawing.Color.Transparent, New System.Drawing.Point(0, 0), New Size(nb.Width, nb.Height), 0.8, ShadowStyle.SoftSquare)
             dn.DrawImage(currentBitmap, xtrasize, xtrasize, picWidth, picHeight)
+            dn.Dispose()
             ' Images loaded with FromFile keep their file locked until disposed.
             currentBitmap.Dispose()
             Return nb
 
         Catch ex As Exception
+            If currentBitmap IsNot Nothing Then currentBitmap.Dispose()
             Exit Function
         End Try
     End Function
@@ -284,6 +291,7 @@ Module Module1
                 MainForm.pb2.Refresh()
             End If
 
+            Dim tries As Integer = 0
 TryAgain:
             If Settings.PictureCount <> 0 Then 'So if they delete images, pretty much just does background until timer comes through or image list updates.
                 Try
@@ -310,8 +318,8 @@ TryAgain:
                         setDrawHeight = szy
                     End If
                     Dim tmat As New Drawing2D.Matrix
-                    ' Rotation is appended before translation, so each rectangle turns about the
-                    ' origin and is then moved into place.
+                    ' Rotation is appended before translation, so each rectangle turns about its
+                    ' centre at the origin and is then moved into place.
                     tmat.Rotate(PictureLocations(i).Z, Drawing2D.MatrixOrder.Append)
                     tmat.Translate(PictureLocations(i).X + (setDrawWidth / 2), PictureLocations(i).Y + (setDrawHeight / 2), Drawing2D.MatrixOrder.Append)
                     dn.Transform = tmat 'in graph space.
@@ -322,15 +330,19 @@ TryAgain:
                         neg = RAND.Next(0, 255)
                         neg2 = RAND.Next(0, 255)
                         neg3 = RAND.Next(0, 255)
-                        ' The rectangle spans (-w,-h) to (0,0), so its bottom-right corner sits on
-                        ' the rotation point.
-                        dn.DrawRectangle(New System.Drawing.Pen(System.Drawing.Color.FromArgb(225, 50, 50, 50)), -setDrawWidth, -setDrawHeight, setDrawWidth, setDrawHeight)
-                        dn.FillRectangle(New SolidBrush(System.Drawing.Color.FromArgb(225, neg, neg2, neg3)), -setDrawWidth, -setDrawHeight, setDrawWidth, setDrawHeight)
+                        ' The rectangle is centred on the rotation point.
+                        Using edge As New System.Drawing.Pen(System.Drawing.Color.FromArgb(225, 50, 50, 50)), fill As New SolidBrush(System.Drawing.Color.FromArgb(225, neg, neg2, neg3))
+                            dn.DrawRectangle(edge, -setDrawWidth \ 2, -setDrawHeight \ 2, setDrawWidth, setDrawHeight)
+                            dn.FillRectangle(fill, -setDrawWidth \ 2, -setDrawHeight \ 2, setDrawWidth, setDrawHeight)
+                        End Using
                     Catch ex As Exception
                     End Try
                     dn.Restore(state)
+                    tmat.Dispose()
                 Catch ex As Exception
-                    GoTo TryAgain
+                    ' A failure that comes again each time is given up after three tries.
+                    tries += 1
+                    If tries < 3 Then GoTo TryAgain
                 End Try
             End If
             drawtime = clockit()
@@ -354,6 +366,7 @@ TryAgain:
             MainForm.pb2.Refresh()
         End If
 
+        dn.Dispose()
         MainForm.BackgroundImage = desk
         MainForm.Refresh()
     End Sub

@@ -172,10 +172,11 @@ Public Class SettingsInfo
         Try
             Dim mySerializer As XmlSerializer
             mySerializer = New XmlSerializer(GetType(SettingsInfo))
-            Dim myFileStream As System.IO.FileStream = New System.IO.FileStream(setfile, FileMode.Open)
-            Dim tmpsi As SettingsInfo = CType(mySerializer.Deserialize(myFileStream), SettingsInfo)
-            myFileStream.Close()
-            Return tmpsi
+            Using myFileStream As System.IO.FileStream = New System.IO.FileStream(setfile, FileMode.Open)
+                Dim tmpsi As SettingsInfo = CType(mySerializer.Deserialize(myFileStream), SettingsInfo)
+                myFileStream.Close()
+                Return tmpsi
+            End Using
         Catch ex As Exception
             Return GenerateDefaultSettings()
         End Try
@@ -196,6 +197,7 @@ Public Class SettingsInfo
         If LastUpdateCheck.AddDays(14) > Today Then Exit Sub
         'check the file on the server last revision
         Dim webversion As String = CheckLatestVersion("http://www.dordebex.example/software/photostacker_latest_version.txt")
+        LastUpdateCheck = Today
         'check the local files current version number
         Dim localversion As String = Application.ProductVersion
         'if theyre the same, return
@@ -210,6 +212,7 @@ Public Class SettingsInfo
             'and nagivate to the page. if they say skip this version
             'then skiplatest is set to true.
             NewestVersion = webversion
+            SkipVersion = False
             Select Case MessageBox.Show("An update to Photo Stacker (version " & webversion & ") is available." & vbCrLf & "Would you like to download it now?", "Update Available", MessageBoxButtons.YesNoCancel, MessageBoxIcon.Question, MessageBoxDefaultButton.Button1)
                 Case DialogResult.Yes
                     Try
@@ -223,7 +226,6 @@ Public Class SettingsInfo
                     'nothing yet, leaving this here.
             End Select
         End If
-        LastUpdateCheck = Today
     End Sub
     ''' <summary>
     ''' Returns the whole response body as the version. On any failure it returns the local version,

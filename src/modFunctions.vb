@@ -75,9 +75,8 @@ Module modFunctions
             tFiles = System.IO.Directory.GetFiles(directoryName, searchPatterns(i))
             If tFiles IsNot Nothing Then fileList.AddRange(tFiles)
         Next
-        ' Root matches are returned alone only when there is at least one match and subfolders are
-        ' not wanted.
-        If fileList.Count > 0 AndAlso includeSubfolders = False Then
+        ' Root matches, even none, are returned alone when subfolders are not wanted.
+        If includeSubfolders = False Then
             returnFiles = New String(fileList.Count - 1) {}
             fileList.CopyTo(returnFiles)
             Return returnFiles

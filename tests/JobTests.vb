@@ -10,9 +10,10 @@ Public Class JobTests
 
     ''' <summary>
     ''' Saves the settings with an orange background and starts the built program as a user would,
-    ''' with HOME at the test's home; fails unless it exits by itself, having set the wallpaper.
+    ''' with HOME at the test's home; fails unless it exits by itself without error. Returns what
+    ''' it printed.
     ''' </summary>
-    Private Sub RunProgram(ByVal args As String)
+    Private Function RunProgram(ByVal args As String) As String
         Settings.BackgroundColor = New SettingsInfo.ColorRGB(Orange.R, Orange.G, Orange.B)
         SaveSettings()
         Dim start As New ProcessStartInfo("mono", """" & Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "Photo Stacker.exe") & """ " & args)
@@ -26,9 +27,10 @@ Public Class JobTests
             Dim exited As Boolean = p.WaitForExit(120000)
             If Not exited Then p.Kill()
             Assert.True(exited, "the program did not exit")
-            Assert.Contains("wallpaper: " & OutPutFile, output.Result)
+            Assert.Equal(0, p.ExitCode)
+            Return output.Result
         End Using
-    End Sub
+    End Function
 
     Private Sub SaveSettings()
         Directory.CreateDirectory(UserFolder)
@@ -60,7 +62,7 @@ Public Class JobTests
 
     <Fact>
     Public Sub QuietWritesTheWallpaperFromTheSavedSettings()
-        RunProgram("/quiet")
+        Assert.Contains("wallpaper: " & OutPutFile, RunProgram("/quiet"))
 
         For Each file As String In {OutPutFile, Replace(OutPutFile, ".bmp", ".jpg")}
             Dim counts As Dictionary(Of Integer, Integer) = ColorCounts(file)
@@ -69,11 +71,24 @@ Public Class JobTests
                 Assert.True(Shows(counts, c), c.Name & " is missing from " & file)
             Next
         Next
+
+        ' A background photo that is gone makes no wallpaper.
+        File.Delete(OutPutFile)
+        Settings.Background = SettingsInfo.BackgroundType.Photo
+        Settings.BackgroundPhoto = Path.Combine(home, "gone.jpg")
+        Assert.DoesNotContain("wallpaper:", RunProgram("/quiet"))
+        Assert.False(File.Exists(OutPutFile))
+
+        ' A picture folder that is gone leaves the background alone.
+        Settings.Background = SettingsInfo.BackgroundType.Color
+        Directory.Delete(Pictures, True)
+        Assert.Contains("wallpaper: " & OutPutFile, RunProgram("/quiet"))
+        Assert.True(Near(Orange, Dominant(ColorCounts(OutPutFile))))
     End Sub
 
     <Fact>
     Public Sub QuietRandomWritesTheWallpaperFromRandomSettings()
-        RunProgram("/quiet /random")
+        Assert.Contains("wallpaper: " & OutPutFile, RunProgram("/quiet /random"))
 
         Using bmp As New Bitmap(OutPutFile)
             Assert.NotEqual(Orange.ToArgb(), bmp.GetPixel(0, 0).ToArgb())
@@ -83,6 +98,9 @@ Public Class JobTests
     <Fact>
     Public Sub TheWindowOpensWithTheSavedSettings()
         Settings.PictureCount = 50
+        Dim tile As String = appLocation & "res" & Path.DirectorySeparatorChar & "tiles" & Path.DirectorySeparatorChar & "tile3.jpg"
+        Settings.Background = SettingsInfo.BackgroundType.Tile
+        Settings.BackgroundTile = tile
 
         Dim form As Form1 = SaveAndOpenWindow()
 
@@ -91,6 +109,7 @@ Public Class JobTests
         Assert.Equal("(4)", form.lblMaxCount.Text)
         Assert.Equal(5, form.listBackground.Items.Count)
         Assert.NotNull(form.BackgroundImage)
+        Assert.Equal(tile, Settings.BackgroundTile)
     End Sub
 
     <Fact>
@@ -123,9 +142,12 @@ Public Class JobTests
     <Fact>
     Public Sub GenerateWritesTheWallpaperOnItsGenerator()
         Dim form As Form1 = SaveAndOpenWindow()
+        Dim offThread As Boolean
+        AddHandler form.lblStatus.TextChanged, Sub() offThread = offThread Or form.InvokeRequired
 
         form.btnGenerate.PerformClick()
         WaitUntil(Function() Not backgen.IsRunning)
+        Assert.False(offThread, "the generator changed the window from its own thread")
 
         Dim counts As Dictionary(Of Integer, Integer) = ColorCounts(OutPutFile)
         For Each c As Color In PhotoColors
@@ -271,7 +293,7 @@ Public Class JobTests
                 Settings.LastUpdateCheck = old
                 Settings.RunAutomaticUpdates()
                 Assert.Equal(1, server.Requests)
-                Assert.Equal(old, Settings.LastUpdateCheck)
+                Assert.Equal(Today, Settings.LastUpdateCheck)
             Finally
                 Net.WebRequest.DefaultWebProxy = proxy
             End Try

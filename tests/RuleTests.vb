@@ -55,7 +55,24 @@ Public Class RuleTests
         Assert.Equal(6, all.Length)
         Assert.Equal(Path.Combine(Pictures, "sub", "magenta.jpg"), all(4))
         Assert.Equal(Path.Combine(deep, "deep.jpg"), all(5))
+        Assert.Empty(GetFiles(Pictures, False, {"magenta.jpg"}))
+        Assert.Equal({Path.Combine(Pictures, "sub", "magenta.jpg")}, GetFiles(Pictures, True, {"magenta.jpg"}))
         Assert.Throws(Of DirectoryNotFoundException)(Function() GetFiles(Path.Combine(Pictures, "missing"), False, "*.jpg"))
+    End Sub
+
+    <Fact>
+    Public Sub APreviewThatCannotPlaceAPictureStillEnds()
+        Settings.PictureCount = 3
+        PictureLocations = New Module1.Location(0) {}
+        MainForm = New Form1()
+        Dim desk As Image = CreateBackground()
+
+        Dim t As New Threading.Thread(Sub() DrawImagesScatteredPreview(OutPutFile, desk))
+        t.IsBackground = True
+        t.Start()
+        Dim ended As Boolean = t.Join(30000)
+        MainForm = Nothing
+        Assert.True(ended, "the preview retries the same picture for ever")
     End Sub
 
     <Fact>
