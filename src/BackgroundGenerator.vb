@@ -26,9 +26,6 @@ Public Class BackgroundGenerator
             Exit Sub
         End If
 
-        Dim desktopBounds As Drawing.Rectangle = System.Windows.Forms.Screen.PrimaryScreen.Bounds
-        Dim ScreenSize As Drawing.Size = desktopBounds.Size
-
         Dim g As Drawing.Graphics = Graphics.FromImage(Desk)
         g.SmoothingMode = Drawing2D.SmoothingMode.AntiAlias
         g.InterpolationMode = Drawing2D.InterpolationMode.HighQualityBicubic
@@ -54,11 +51,11 @@ Public Class BackgroundGenerator
                 With MainForm
                     ' For example, i = 5 with count = 20 shows 25. The bar never reaches 100
                     ' inside the loop and is reset to 0 afterwards.
-                    .pb.Value = CInt(CDbl(i) / CDbl(count) * 100)
+                    .pb.Value = CInt(i / count * 100)
                     .pb.Refresh()
                     .lblStatus.Text = "Generating background...picture " & i + 1 & " of " & Settings.PictureCount
                     .lblStatus.Refresh()
-                    .pb2.Value = CInt(CDbl(i) / CDbl(Settings.PictureCount) * 100)
+                    .pb2.Value = CInt(i / Settings.PictureCount * 100)
                     .pb2.Refresh()
                 End With
                 End Sub))
@@ -94,14 +91,14 @@ Public Class BackgroundGenerator
                 Dim n_width As Integer
                 Dim n_height As Integer
                 If ar > 1 Then
-                    n_width = CInt(h)
+                    n_width = h
                     n_height = CInt(h / ar)
                 ElseIf ar = 1 Then
-                    n_width = CInt(h)
-                    n_height = CInt(h)
+                    n_width = h
+                    n_height = h
                 Else
                     n_width = CInt(h * ar)
-                    n_height = CInt(h)
+                    n_height = h
                 End If
 
                 Dim state As Drawing2D.GraphicsState = g.Save()
@@ -113,7 +110,7 @@ Public Class BackgroundGenerator
                 mtx.Translate(PictureLocations(i).X + n_width / 2, PictureLocations(i).Y + n_height / 2, Drawing2D.MatrixOrder.Append)
                 g.Transform = mtx
                 Try
-                    DrawImageTransparent(g, img, New Drawing.Rectangle(0 - n_width \ 2, 0 - n_height \ 2, n_width, n_height), Settings.PictureOpacity)
+                    DrawImageTransparent(g, img, New Drawing.Rectangle(-n_width \ 2, -n_height \ 2, n_width, n_height), Settings.PictureOpacity)
                 Catch ex As Exception
 
                 End Try

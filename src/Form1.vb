@@ -347,9 +347,9 @@ Public Class Form1
             Me.lblSize.Text = CStr(Me.trkSize.Value) & " pixels"
 
             Me.picColor.BackColor = Color.FromArgb( _
-                                CInt(.BackgroundColor.R), _
-                                CInt(.BackgroundColor.G), _
-                                CInt(.BackgroundColor.B))
+                                .BackgroundColor.R, _
+                                .BackgroundColor.G, _
+                                .BackgroundColor.B)
 
             Select Case .Background
                 Case SettingsInfo.BackgroundType.Color

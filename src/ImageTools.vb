@@ -344,11 +344,9 @@ Public Class ImageTools
             ' effect.
             Case ShadowStyle.HardSquare
                 Dim ShadowRectHard = New System.Drawing.Rectangle(shadowLocation, shadowSize)
-                Dim roundedRectHard = New Drawing2D.GraphicsPath
                 Using hardBrush As New SolidBrush(shadowInnerColor)
                     grf.FillRectangle(hardBrush, ShadowRectHard)
                 End Using
-                roundedRectHard.Dispose()
             Case ShadowStyle.SoftRounded
                 Dim rect As New Rectangle(shadowLocation, shadowSize)
                 ' Corners are 2% of each side, so 300x200 gives 6x4 corners.

@@ -38,7 +38,6 @@ Module Module1
 
     Friend RAND As New Random()
     Private lastClockTicks As Double
-    Private maxcachesize As Integer = 150
     ''' <summary>
     ''' With no command line the settings form opens. "/quiet" renders without a form, and "/quiet
     ''' /random" also replaces the saved settings with random ones.
@@ -134,7 +133,6 @@ Module Module1
         Try
             ' Resets the timing baseline used by clockit.
             clockit()
-            Dim outi As Image
             Dim desk As Bitmap
             Dim dn As Graphics
             Dim scrsz As Rectangle = Screen.PrimaryScreen.Bounds
@@ -174,12 +172,11 @@ Module Module1
                         bgpic = New Bitmap(photo)
                     End Using
                     Dim fillRec As Rectangle = GetFillRectangle(bgpic.Size, sz)
-                    DrawImageTransparent(dn, bgpic, fillRec, CSng(Settings.BackgroundOpacity))
+                    DrawImageTransparent(dn, bgpic, fillRec, Settings.BackgroundOpacity)
                     bgpic.Dispose()
             End Select
             dn.Dispose()
-            outi = desk
-            Return outi
+            Return desk
         Catch ex As Exception
             Return Nothing
         End Try
@@ -275,7 +272,6 @@ Module Module1
         If desk Is Nothing Then Exit Sub
         Dim drawtime As Single
         Dim totaltime As Single
-        Dim scrsz As Size = Screen.PrimaryScreen.Bounds.Size
         Dim dn As Graphics = Graphics.FromImage(desk)
         dn.SmoothingMode = Drawing.Drawing2D.SmoothingMode.AntiAlias
         dn.InterpolationMode = Drawing2D.InterpolationMode.HighQualityBicubic

@@ -109,8 +109,7 @@ Public Class SettingsInfo
             End With
             Return res
         Catch ex As Exception
-            Dim defstuff As SettingsInfo = GenerateDefaultSettings()
-            Return defstuff
+            Return GenerateDefaultSettings()
         End Try
     End Function
     ''' <summary>
@@ -173,9 +172,7 @@ Public Class SettingsInfo
             Dim mySerializer As XmlSerializer
             mySerializer = New XmlSerializer(GetType(SettingsInfo))
             Using myFileStream As System.IO.FileStream = New System.IO.FileStream(setfile, FileMode.Open)
-                Dim tmpsi As SettingsInfo = CType(mySerializer.Deserialize(myFileStream), SettingsInfo)
-                myFileStream.Close()
-                Return tmpsi
+                Return CType(mySerializer.Deserialize(myFileStream), SettingsInfo)
             End Using
         Catch ex As Exception
             Return GenerateDefaultSettings()
