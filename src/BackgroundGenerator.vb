@@ -104,9 +104,9 @@ Public Class BackgroundGenerator
                 Dim state As Drawing2D.GraphicsState = g.Save()
                 Dim mtx As New Drawing2D.Matrix()
                 ' With Append order the rotation is applied first and the translation second. The
-                ' picture, centred on the origin, is turned by Z degrees about its centre and then
+                ' picture, centred on the origin, is turned by its tilt about its centre and then
                 ' moved to its location.
-                mtx.Rotate(PictureLocations(i).Z, Drawing2D.MatrixOrder.Append)
+                mtx.Rotate(PictureLocations(i).Tilt, Drawing2D.MatrixOrder.Append)
                 mtx.Translate(PictureLocations(i).X + n_width / 2, PictureLocations(i).Y + n_height / 2, Drawing2D.MatrixOrder.Append)
                 g.Transform = mtx
                 Try

@@ -19,13 +19,13 @@ Module Module1
     Friend backgen As BackgroundGenerator
 
     ''' <summary>
-    ''' Z holds the tilt in degrees for each picture, not a depth.
+    ''' Where each picture is placed, and its tilt in degrees.
     ''' </summary>
     Friend PictureLocations() As Location
     Structure Location
         Public X As Integer
         Public Y As Integer
-        Public Z As Integer
+        Public Tilt As Integer
     End Structure
 
     Friend FormIsClosing As Boolean = False
@@ -209,7 +209,7 @@ Module Module1
             If signpocket < 4 Then negpos = tilt Else negpos = -tilt
             res(p).X = randX
             res(p).Y = randY
-            res(p).Z = negpos
+            res(p).Tilt = negpos
         Next
         Return res
     End Function
@@ -316,18 +316,18 @@ TryAgain:
                     Dim tmat As New Drawing2D.Matrix
                     ' Rotation is appended before translation, so each rectangle turns about its
                     ' centre at the origin and is then moved into place.
-                    tmat.Rotate(PictureLocations(i).Z, Drawing2D.MatrixOrder.Append)
+                    tmat.Rotate(PictureLocations(i).Tilt, Drawing2D.MatrixOrder.Append)
                     tmat.Translate(PictureLocations(i).X + (setDrawWidth / 2), PictureLocations(i).Y + (setDrawHeight / 2), Drawing2D.MatrixOrder.Append)
                     dn.Transform = tmat 'in graph space.
-                    Dim neg As Integer
-                    Dim neg2 As Integer
-                    Dim neg3 As Integer
+                    Dim red As Integer
+                    Dim green As Integer
+                    Dim blue As Integer
                     Try
-                        neg = RAND.Next(0, 255)
-                        neg2 = RAND.Next(0, 255)
-                        neg3 = RAND.Next(0, 255)
+                        red = RAND.Next(0, 255)
+                        green = RAND.Next(0, 255)
+                        blue = RAND.Next(0, 255)
                         ' The rectangle is centred on the rotation point.
-                        Using edge As New System.Drawing.Pen(System.Drawing.Color.FromArgb(225, 50, 50, 50)), fill As New SolidBrush(System.Drawing.Color.FromArgb(225, neg, neg2, neg3))
+                        Using edge As New System.Drawing.Pen(System.Drawing.Color.FromArgb(225, 50, 50, 50)), fill As New SolidBrush(System.Drawing.Color.FromArgb(225, red, green, blue))
                             dn.DrawRectangle(edge, -setDrawWidth \ 2, -setDrawHeight \ 2, setDrawWidth, setDrawHeight)
                             dn.FillRectangle(fill, -setDrawWidth \ 2, -setDrawHeight \ 2, setDrawWidth, setDrawHeight)
                         End Using

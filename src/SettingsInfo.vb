@@ -91,15 +91,15 @@ Public Class SettingsInfo
                 Dim wh As Integer = RAND.Next(0, UBound(options) + 1)
                 .PhotoPath = options(wh)
                 If IO.Directory.Exists(.PhotoPath) Then
-                    Dim fless() As String
+                    Dim files() As String
                     Try
-                        fless = GetFiles(.PhotoPath, .IncludeSubfolders, "*.jpg")
+                        files = GetFiles(.PhotoPath, .IncludeSubfolders, "*.jpg")
                         ' Over 100 files gives 10..99 pictures. Otherwise it gives 20% up to one
                         ' less than the file count, so 50 files gives 10..49.
-                        If fless.Length > 100 Then
+                        If files.Length > 100 Then
                             .PictureCount = RAND.Next(10, 100)
                         Else
-                            .PictureCount = RAND.Next(fless.Length * 0.2, fless.Length)
+                            .PictureCount = RAND.Next(files.Length * 0.2, files.Length)
                         End If
                     Catch ex As Exception
                         ' PictureCount also stays 0 when the chosen folder doesn't exist.
@@ -134,13 +134,13 @@ Public Class SettingsInfo
             .SkipVersion = False
             .NewestVersion = Application.ProductVersion
             If IO.Directory.Exists(.PhotoPath) Then
-                Dim fless() As String
+                Dim files() As String
                 Try
-                    fless = GetFiles(.PhotoPath, .IncludeSubfolders, "*.jpg")
-                    If fless.Length > 50 Then
+                    files = GetFiles(.PhotoPath, .IncludeSubfolders, "*.jpg")
+                    If files.Length > 50 Then
                         .PictureCount = 50
                     Else
-                        .PictureCount = fless.Length
+                        .PictureCount = files.Length
                     End If
                 Catch ex As Exception
                     .PictureCount = 1

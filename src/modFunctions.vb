@@ -104,28 +104,28 @@ Module modFunctions
         ' Lists immediate children only. With includeSubfolders, each child's descendants are
         ' appended after all the children. Example: a root holding A and B, where A holds A1,
         ' gives A, B, A1.
-        Dim subDivitions As String() = System.IO.Directory.GetDirectories(directoryName)
-        If subDivitions Is Nothing Then
+        Dim subDivisions As String() = System.IO.Directory.GetDirectories(directoryName)
+        If subDivisions Is Nothing Then
             Return Nothing
             'if not subfolders flag, bail early
         ElseIf includeSubfolders = False Then
-            Return subDivitions
+            Return subDivisions
         End If
         Dim subFolders As New ArrayList
-        subFolders.AddRange(subDivitions)
+        subFolders.AddRange(subDivisions)
         Dim i As Integer
         Dim subSubDivisions() As String
-        For i = 0 To subDivitions.Length - 1
+        For i = 0 To subDivisions.Length - 1
             ' Recursion goes one level per folder depth. An unreadable folder anywhere throws and
             ' ends the whole listing.
-            subSubDivisions = GetFolders(subDivitions(i), includeSubfolders)
+            subSubDivisions = GetFolders(subDivisions(i), includeSubfolders)
             If subSubDivisions IsNot Nothing Then
                 subFolders.AddRange(subSubDivisions)
             End If
         Next
-        subDivitions = New String(subFolders.Count - 1) {}
-        subFolders.CopyTo(subDivitions)
-        Return subDivitions
+        subDivisions = New String(subFolders.Count - 1) {}
+        subFolders.CopyTo(subDivisions)
+        Return subDivisions
     End Function
 
 End Module

@@ -36,7 +36,7 @@ Public Class RuleTests
         For i As Integer = 0 To 39
             Assert.InRange(locations(i).X, 30, screenSize.Width - 61)
             Assert.InRange(locations(i).Y, 30, screenSize.Height - 61)
-            Assert.InRange(locations(i).Z, -20, 20)
+            Assert.InRange(locations(i).Tilt, -20, 20)
         Next
         Assert.Equal(New Module1.Location(), locations(40))
     End Sub
