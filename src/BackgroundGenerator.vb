@@ -2,6 +2,7 @@ Public Class BackgroundGenerator
 
     Private t As Threading.Thread
     Private maxcachesize As Integer = 150
+    Private stopping As Boolean
 
 
     Public Sub New(ByVal filename As String, ByVal img As Drawing.Bitmap)
@@ -11,12 +12,28 @@ Public Class BackgroundGenerator
 
     Public Sub StartRunning()
         IsRunning = True
-        t = New Threading.Thread(AddressOf StartThread)
+        t = New Threading.Thread(AddressOf RunThread)
+        ' A run that the closed window stopped does not keep the process alive.
+        t.IsBackground = True
         t.Start()
     End Sub
 
+    ''' <summary>
+    ''' The run ends at its next picture. An aborted thread would leave GDI+ objects half freed
+    ''' under Mono.
+    ''' </summary>
     Public Sub StopRunning()
-        t.Abort()
+        stopping = True
+    End Sub
+
+    ''' <summary>
+    ''' A window that has closed during the run can no longer be invoked, and the run just ends.
+    ''' </summary>
+    Private Sub RunThread()
+        Try
+            StartThread()
+        Catch ex As InvalidOperationException
+        End Try
     End Sub
 
     Private Sub StartThread()
@@ -45,6 +62,7 @@ Public Class BackgroundGenerator
 
         Dim i As Integer
         For i = 0 To Settings.PictureCount - 1
+            If stopping Then Exit For
             If Not MainForm Is Nothing Then
                 ' The window is changed on its own thread, which this one waits for.
                 MainForm.Invoke(New MethodInvoker(Sub()
@@ -135,6 +153,12 @@ Public Class BackgroundGenerator
                 End Sub))
             End If
         Next
+        ' A stopped run leaves the window, the files and the wallpaper as they are.
+        If stopping Then
+            g.Dispose()
+            IsRunning = False
+            Exit Sub
+        End If
 
         If Not MainForm Is Nothing Then
             MainForm.Invoke(New MethodInvoker(Sub()

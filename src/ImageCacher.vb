@@ -6,6 +6,7 @@ Public Class ImageCacher
 
     Private t As Threading.Thread
     Private maxcachesize As Integer = 150
+    Private stopping As Boolean
 
     Public Sub StartRunning()
         IsRunning = True
@@ -13,8 +14,13 @@ Public Class ImageCacher
         t.Start()
     End Sub
 
+    ''' <summary>
+    ''' Returns once the photo being scaled is done. An aborted thread would leave GDI+ objects half
+    ''' freed under Mono.
+    ''' </summary>
     Public Sub StopRunning()
-        t.Abort()
+        stopping = True
+        t.Join()
     End Sub
 
     Private Sub StartThread()
@@ -24,7 +30,7 @@ Public Class ImageCacher
                 imgHT = New Hashtable(files.Length)
             End If
             For Each file As String In files
-                If FormIsClosing Then Exit For
+                If FormIsClosing OrElse stopping Then Exit For
                 If Not imgHT.Contains(file) Then
                     imgHT.Add(file, GetScaledImage(file, maxcachesize))
                 End If

@@ -165,23 +165,21 @@ Public Class JobTests
         Settings.PictureCount = 40
         Dim form As Form1 = SaveAndOpenWindow()
         WaitUntil(Function() Not cache.IsRunning)
-        ' The generator then leaves the window alone, so that it is stopped in its own work, and
-        ' caches each picture that it places.
-        MainForm = Nothing
+        ' The generator then caches each picture that it places.
         imgHT = Nothing
 
         form.btnGenerate.PerformClick()
+        Dim generator As BackgroundGenerator = backgen
         WaitUntil(Function() imgHT IsNot Nothing AndAlso imgHT.Count > 0)
         form.btnGenerate.PerformClick()
+        Dim placed As Integer = imgHT.Count
 
         Assert.Null(backgen)
         Assert.Equal("Generate", form.btnGenerate.Text)
         Assert.Equal("Generate", form.btnGenerate2.Text)
-        Dim placed As Integer = imgHT.Count
-        Threading.Thread.Sleep(500)
+        WaitUntil(Function() Not generator.IsRunning)
         Assert.InRange(imgHT.Count, placed, placed + 1)
         Assert.False(File.Exists(OutPutFile))
-        MainForm = form
     End Sub
 
     <Fact>
